@@ -6,7 +6,7 @@ Imports RootPro.RootProCAD
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Tools.Applications.ProgrammingModel.dll", "9.0.0.0"), CLSCompliant(False)> Public NotInheritable Class RootProCADApplication
 	Inherits RootPro.RootProCAD.ApplicationEntryPoint
 
-	Private Declare Function DeleteObject Lib "gdi32" (ByVal hObject As Integer) As Boolean
+	Private Declare Function DeleteObject Lib "gdi32" (ByVal hObject As IntPtr) As Boolean
 	Private toolBerName As String
 	Private buttonName1 As String
 	Private comboBoxName1 As String
@@ -131,7 +131,7 @@ Imports RootPro.RootProCAD
         command.Name = commandName1
         Dim parameterGroups As Command.CommandParameterGroupCollection = command.ParameterGroups
         ' ParameterChanged looks this point parameter up by its ID through GetParameterItemByID.
-        Dim parameterGroup As Command.CommandParameterGroup = parameterGroups.Add(Command.ParameterItemType.Point, 0, "配置点座標")
+        Dim parameterGroup As Command.CommandParameterGroup = parameterGroups.Add(RootPro.RootProCAD.Command.ParameterItemType.Point, 0, "配置点座標")
         ''パラメータの1つが変更されたときに呼ばれる
         AddHandler command.ParameterChanged, AddressOf command_ParameterChanged
 
