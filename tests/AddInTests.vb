@@ -1,6 +1,3 @@
-Imports RootPro.RootProCAD.Command
-Imports RootPro.RootProCAD.Geometry
-
 Public Class AddInTests
     Private ReadOnly host As New Host
     Private ReadOnly addIn As New RCAddInToolBarVB.RootProCADApplication
