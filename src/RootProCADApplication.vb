@@ -67,6 +67,15 @@ Imports RootPro.RootProCAD
         System.Object, ByVal e As System.EventArgs) Handles Me.Shutdown
         ' The name must match the one passed to AddCommand in SetToolBer.
         CommandManager.RemoveCommand(commandResistName)
+        ' The toolbar outlives this instance, so its button must no longer call it.
+        Dim tls() As ToolBar = ToolBars.FindByText(toolBerName)
+        If tls IsNot Nothing Then
+            Dim tlbutton() As ToolBarItem = tls(0).Items.Find(buttonName1)
+            If tlbutton.Length <> 0 Then
+                Dim button As ToolBarButtonItem = CType(tlbutton(0), ToolBarButtonItem)
+                RemoveHandler button.Click, AddressOf button_Click
+            End If
+        End If
     End Sub
 
     ''' <summary>

@@ -88,10 +88,13 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub UnloadRemovesCommand()
+    Public Sub UnloadRemovesCommandAndClickHandler()
         host.Load(addIn)
         host.Unload(addIn)
 
         Assert.False(host.CommandManager.Commands.ContainsKey("RcSampleLineTextCS"))
+        host.Load(New RCAddInToolBarVB.RootProCADApplication)
+        PlaceAt(1, 2)
+        Assert.Single(host.ActiveDocument.CurrentDrawing.Shapes)
     End Sub
 End Class
