@@ -104,6 +104,7 @@ Imports RootPro.RootProCAD
 
             c = System.Drawing.Color.FromArgb(255, 192, 192, 192)
             DeleteObject(hBmp)
+            bmp.Dispose()
 
             button.ToolTipText = "選ばれている文字を書きます。"
             button.Name = buttonName1
