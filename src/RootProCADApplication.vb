@@ -7,18 +7,18 @@ Imports RootPro.RootProCAD
 	Inherits RootPro.RootProCAD.ApplicationEntryPoint
 
 	Private Declare Function DeleteObject Lib "gdi32" (ByVal hObject As IntPtr) As Boolean
-	Private toolBerName As String
+	Private toolBarName As String
 	Private buttonName1 As String
 	Private comboBoxName1 As String
-	Private commandResistName As String
+	Private commandRegisterName As String
 	Private commandName1 As String
 	Private maxComboBoxListSize As Integer
 	Public Sub New()
 		MyBase.New()
-		toolBerName = "LineText"
+		toolBarName = "LineText"
 		buttonName1 = "RcSampleLineTextCommand1"
 		comboBoxName1 = "RcSampleLineTextcomboBox1"
-		commandResistName = "RcSampleLineTextCS"
+		commandRegisterName = "RcSampleLineTextCS"
 		commandName1 = "1 行文字列"
 		' This is the cap for recent texts kept in the combo box.
 		maxComboBoxListSize = 15 'コンボ初期表示アイテム数
@@ -37,7 +37,7 @@ Imports RootPro.RootProCAD
     Protected Overrides Sub FinishInitialization()
         MyBase.FinishInitialization()
         Me.OnStartup()
-        ' Startup is raised only after the base initialization, so SetToolBer runs with the base
+        ' Startup is raised only after the base initialization, so SetToolBar runs with the base
         ' already initialized.
         RaiseEvent Startup(Me, System.EventArgs.Empty)
     End Sub
@@ -61,14 +61,14 @@ Imports RootPro.RootProCAD
 
     Private Sub RootProCADApplication_Startup(ByVal sender As _
          System.Object, ByVal e As System.EventArgs) Handles Me.Startup
-        SetToolBer()
+        SetToolBar()
     End Sub
     Private Sub RootProCADApplication_Shutdown(ByVal sender As _
         System.Object, ByVal e As System.EventArgs) Handles Me.Shutdown
-        ' The name must match the one passed to AddCommand in SetToolBer.
-        CommandManager.RemoveCommand(commandResistName)
+        ' The name must match the one passed to AddCommand in SetToolBar.
+        CommandManager.RemoveCommand(commandRegisterName)
         ' The toolbar outlives this instance, so its button must no longer call it.
-        Dim tls() As ToolBar = ToolBars.FindByText(toolBerName)
+        Dim tls() As ToolBar = ToolBars.FindByText(toolBarName)
         If tls IsNot Nothing Then
             Dim tlbutton() As ToolBarItem = tls(0).Items.Find(buttonName1)
             If tlbutton.Length <> 0 Then
@@ -81,11 +81,11 @@ Imports RootPro.RootProCAD
     ''' <summary>
     ''' ボタンを追加する
     ''' </summary>
-    Public Sub SetToolBer()
+    Public Sub SetToolBar()
         Dim tls() As ToolBar
-        tls = ToolBars.FindByText(toolBerName)
+        tls = ToolBars.FindByText(toolBarName)
         If tls Is Nothing Then
-            Dim tl As ToolBar = ToolBars.Add(toolBerName)
+            Dim tl As ToolBar = ToolBars.Add(toolBarName)
 
             Dim button As ToolBarButtonItem = CType(tl.Items.Add(ToolBarItemType.ButtonItem), ToolBarButtonItem)
             button.DisplayStyle = ToolBarItemDisplayStyle.Text
@@ -137,7 +137,7 @@ Imports RootPro.RootProCAD
         End If
 
         ''コマンドを登録する
-        Dim command As Command.Command = CommandManager.AddCommand(commandResistName)
+        Dim command As Command.Command = CommandManager.AddCommand(commandRegisterName)
         command.Name = commandName1
         Dim parameterGroups As Command.CommandParameterGroupCollection = command.ParameterGroups
         ' ParameterChanged looks this point parameter up by its ID through GetParameterItemByID.
@@ -151,8 +151,8 @@ Imports RootPro.RootProCAD
     ''ボタンをクリックした時の処理
     Public Sub button_Click( _
      ByVal sender As System.Object, ByVal e As System.EventArgs)
-        ' The command runs by its registered name, so SetToolBer must have added it first.
-        CommandManager.ExecuteCommand(commandResistName)
+        ' The command runs by its registered name, so SetToolBar must have added it first.
+        CommandManager.ExecuteCommand(commandRegisterName)
     End Sub
 
 
@@ -174,7 +174,7 @@ Imports RootPro.RootProCAD
 
     Private Sub DrawLineText(ByVal locatePoint As RootPro.RootProCAD.Geometry.Point2d)
         Dim tls() As ToolBar
-        tls = ToolBars.FindByText(toolBerName)
+        tls = ToolBars.FindByText(toolBarName)
         ' With no toolbar there is no text to place, so nothing is done.
         If tls Is Nothing Then
 
