@@ -92,17 +92,12 @@ Imports RootPro.RootProCAD
             button.Text = "文字"
             Dim asm As System.Reflection.Assembly = _
                 Me.GetType().Assembly
-            Dim ProjectName As String
-            ProjectName = asm.GetName().Name
             Dim rm As New System.Resources.ResourceManager( _
                 asm.GetName().Name & ".Resources", _
                 asm)
             Dim bmp As System.Drawing.Bitmap = _
-             CType((rm.GetObject("LineTextCommandButtonImage")), System.Drawing.Bitmap)
+             CType(rm.GetObject("LineTextCommandButtonImage"), System.Drawing.Bitmap)
             Dim hBmp As IntPtr = bmp.GetHbitmap()
-            Dim c As System.Drawing.Color
-
-            c = System.Drawing.Color.FromArgb(255, 192, 192, 192)
             DeleteObject(hBmp)
             bmp.Dispose()
 
@@ -141,7 +136,7 @@ Imports RootPro.RootProCAD
         command.Name = commandName1
         Dim parameterGroups As Command.CommandParameterGroupCollection = command.ParameterGroups
         ' ParameterChanged looks this point parameter up by its ID through GetParameterItemByID.
-        Dim parameterGroup As Command.CommandParameterGroup = parameterGroups.Add(RootPro.RootProCAD.Command.ParameterItemType.Point, 0, "配置点座標")
+        parameterGroups.Add(RootPro.RootProCAD.Command.ParameterItemType.Point, 0, "配置点座標")
         ''パラメータの1つが変更されたときに呼ばれる
         AddHandler command.ParameterChanged, AddressOf command_ParameterChanged
 
@@ -189,14 +184,11 @@ Imports RootPro.RootProCAD
                 If texts <> "" Then
                     Dim d As Document = ActiveDocument
                     Dim drawing As Drawing = d.CurrentDrawing
-                    Dim TextShape As TextShape = drawing.Shapes.AddText( _
-                        texts, locatePoint, 0)
-
+                    drawing.Shapes.AddText(texts, locatePoint, 0)
                 End If
 
                 ' The list is reordered even when no shape was placed. An empty text is not in the
                 ' list, so it is put at the top.
-                Dim s As Integer = combo.SelectedIndex
                 Dim cStrings() As String = combo.GetItems()
                 Dim so As Integer = cStrings.Length
                 Dim n As Integer
